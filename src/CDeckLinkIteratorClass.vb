@@ -1,6 +1,8 @@
 Imports System.Runtime.CompilerServices
 Imports System.Runtime.InteropServices
 
+Namespace Global.Decklink
+
 ''' <summary>
 ''' New on this class creates the COM object registered under this CLSID. Without the driver
 ''' installed, construction throws a COMException.
@@ -17,3 +19,5 @@ Public Class CDeckLinkIteratorClass
     End Function
 
 End Class
+
+End Namespace

@@ -1,5 +1,7 @@
 Imports System.Runtime.InteropServices
 
+Namespace Global.Decklink
+
 ''' <summary>
 ''' FOURCC encoded 4 byte IDs to select configurable attributes of type boolean,
 ''' int64_t or double via the IDeckLinkAttributes interface.
@@ -90,6 +92,14 @@ Public Interface IDeckLinkIterator
     ''' </returns>
     <PreserveSig()> _
     Function [Next](ByRef device As IDeckLink) As Integer
+End Interface
+
+''' <summary>
+''' The coclass interface: New on it creates CDeckLinkIteratorClass.
+''' </summary>
+<ComImport(), Guid("50FB36CD-3063-4B73-BDBB-958087F2D8BA"), CoClass(GetType(CDeckLinkIteratorClass))> _
+Public Interface CDeckLinkIterator
+    Inherits IDeckLinkIterator
 End Interface
 
 ''' <summary>
@@ -332,3 +342,5 @@ Public Interface IDecklinkProfileCallback
     <PreserveSig()> _
     Function ProfileActivated(ByVal activatedProfile As IDecklinkProfile) As Integer
 End Interface
+
+End Namespace

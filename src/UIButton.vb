@@ -233,6 +233,10 @@ Public Class UIButton
     End Property
 End Class
 
+Public Enum PaletteMode
+    None
+End Enum
+
 Public Class UIButtonProperty
     Protected m_Button As UIButton
 
