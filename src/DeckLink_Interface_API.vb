@@ -195,7 +195,7 @@ Public Interface IDeckLinkProfileIterator
     ''' E_POINTER       if pProfile is null
     ''' </returns>
     <PreserveSig()> _
-    Function [Next](ByRef profile As IDecklinkProfile) As Integer
+    Function [Next](<Out()> ByRef profile As IDecklinkProfile) As Integer
 
 End Interface
 
@@ -217,7 +217,7 @@ Public Interface IDeckLinkProfileManager
     ''' E_POINTER       if profileIterator is NULL
     ''' </returns>
     <PreserveSig()> _
-    Function GetProfiles(ByRef profileIterator As IDeckLinkProfileIterator) As Integer
+    Function GetProfiles(<Out()> ByRef profileIterator As IDeckLinkProfileIterator) As Integer
 
     ''' <summary>
     ''' Returns the requested IDeckLinkProfile object. This can be used to query
@@ -230,7 +230,7 @@ Public Interface IDeckLinkProfileManager
     ''' </returns>
     <PreserveSig()> _
     Function GetProfile(ByVal profileID As BMDProfileID, _
-                        ByRef profile As IDecklinkProfile) As Integer
+                        <Out()> ByRef profile As IDecklinkProfile) As Integer
 
 
     ''' <summary>
