@@ -57,6 +57,7 @@ typedef struct Obj {
 /* The vtables, filled in below the methods */
 static void *iterator_methods[4], *profile_methods[7], *attributes_methods[7];
 
+/* From a pointer to an object's second interface (&o->vtbl2) back to the object */
 #define SECOND(self) ((Obj *)((void ***)(self) - 1))
 
 static Obj *new_object(void **vtbl, const GUID *iid, void **vtbl2, const GUID *iid2)
