@@ -1,16 +1,13 @@
-Imports System.IO
-
 ''' <summary>
 ''' Runs against the DeckLink driver's stand-in (stubs/decklink), which reads the cards from the
 ''' file that DECKLINK_CARDS names.
 ''' </summary>
 Public Class DecklinkDeviceTests
-    Private Shared Function Cards(ByVal ParamArray lines() As String) As String
-        Dim path As String = System.IO.Path.GetTempFileName()
-        File.WriteAllLines(path, lines)
-        Environment.SetEnvironmentVariable("DECKLINK_CARDS", path)
-        Return path
-    End Function
+    Private Shared Sub Cards(ByVal ParamArray lines() As String)
+        Dim file As String = Path.GetTempFileName()
+        System.IO.File.WriteAllLines(file, lines)
+        Environment.SetEnvironmentVariable("DECKLINK_CARDS", file)
+    End Sub
 
     Private Shared Function Profiles(ByVal dev As CaptureDevice) As ComboBox
         Dim cbo As New ComboBox()
