@@ -242,7 +242,7 @@ Public Interface IDeckLinkProfileManager
     ''' E_NOTIMPL       in profile manager mode
     ''' </returns>
     <PreserveSig()> _
-    Function SetCallback(ByVal callback As IDecklinkProfileCallback)
+    Function SetCallback(ByVal callback As IDecklinkProfileCallback) As Integer
 End Interface
 
 ''' <summary>
