@@ -2,7 +2,7 @@ Imports Decklink
 Imports Decklink.BMDProfileID
 Imports System.Runtime.InteropServices
 ''' <summary>
-''' Wraps one DeckLink card for the device list; the shown code keeps the COM object for the life
+''' Wraps one DeckLink card for the device list; it keeps the COM object for the life
 ''' of this instance and never releases it.
 ''' </summary>
 Public Class DecklinkDevice
